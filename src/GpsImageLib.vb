@@ -21,14 +21,12 @@ Public Class GpsImageLib
         ' missing file throws instead of returning Nothing.
         Dim RetVal As System.Drawing.Image = Nothing
         If My.Computer.FileSystem.FileExists(FileName) Then
-            Using fs As New System.IO.FileStream(FileName, FileMode.Open, FileAccess.Read)
-
-                ' Uses the embedded color management, and validateImageData False skips
-                ' validating the image data during loading.
-                Dim mImage As System.Drawing.Image = System.Drawing.Image.FromStream(fs, True, False)
-                ' Image.FromStream needs its stream to stay open for the life of the image.
-                ' The clone is taken while fs is still open so the returned image outlives the
-                ' Using block.
+            ' Uses the embedded color management. The image is loaded by its path, because an
+            ' image loaded from a stream has no PropertyItems under Mono's libgdiplus.
+            Using mImage As System.Drawing.Image = System.Drawing.Image.FromFile(FileName, True)
+                ' Image.FromFile keeps the file open for the life of the image. The clone is
+                ' taken before the Using block releases the file, so the returned image outlives
+                ' it.
                 RetVal = CType(mImage.Clone(), Image)
             End Using
         Else

@@ -16,10 +16,10 @@ Friend Class ImgTreeNode
     Friend pIsImageNode As Boolean = False
 
     Public Sub New(ByVal FullDirName As String)
-        ' Mid is 1-based and LastIndexOf is 0-based, so +2 starts just after the last backslash:
-        ' "C:\Photos\Trip" gives "Trip". With no backslash, LastIndexOf is -1 and the whole string
+        ' Mid is 1-based and LastIndexOf is 0-based, so +2 starts just after the last separator:
+        ' "C:\Photos\Trip" gives "Trip". With no separator, LastIndexOf is -1 and the whole string
         ' is used.
-        MyBase.New(Mid(FullDirName, FullDirName.LastIndexOf("\") + 2))
+        MyBase.New(Mid(FullDirName, FullDirName.LastIndexOf(IO.Path.DirectorySeparatorChar) + 2))
         pDirFullName = FullDirName
     End Sub
 
@@ -28,7 +28,7 @@ Friend Class ImgTreeNode
         ' "C:\P\a\b.jpg" give "a\b.jpg".
         Dim ImgBaseName As String = Mid(ImgFullFileName, BaseDirName.Length + 2)
 
-        Dim FolderParts() As String = ImgBaseName.Split("\"c)
+        Dim FolderParts() As String = ImgBaseName.Split(IO.Path.DirectorySeparatorChar)
         Dim CurNodeItems As TreeNodeCollection = BaseNodes
         Dim CurPath As String = BaseDirName
         Dim CurImgTreeNode As ImgTreeNode = Nothing
@@ -44,7 +44,7 @@ Friend Class ImgTreeNode
 
         For i = FolderParts.GetLowerBound(0) To FolderParts.GetUpperBound(0)
             Dim AktFoldername As String = FolderParts(i)
-            CurPath &= "\" & AktFoldername
+            CurPath &= IO.Path.DirectorySeparatorChar & AktFoldername
 
             ' Only the last segment is the file; this node itself is added there, while the
             ' earlier segments reuse or create folder nodes.
