@@ -516,6 +516,7 @@ Friend Class ImgProgProperties
         End Get
         Set(value As String)
             My.Settings.LayoutNameToCopy = value
+            My.Settings.Save()
         End Set
     End Property
 
@@ -529,6 +530,7 @@ Friend Class ImgProgProperties
         Set(value As String)
             ' Accepted as given, with no trimming or check, like LayoutNameToCopy.
             My.Settings.LayoutBlockToUse = value
+            My.Settings.Save()
         End Set
     End Property
 
