@@ -70,7 +70,7 @@ Public Class PhotoTests
                    Assert.Equal(48.137154, details.GPSLatitudeDec, 4)
                    Assert.Equal(11.576124, details.GPSLongitudeDec, 4)
                    Assert.Equal("North latitude", details.GPSLatitudeRef)
-                   Assert.Equal("90", details.GPSImgDirection)
+                   Assert.Equal("30", details.GPSImgDirection)
                    Assert.Equal("True direction", details.GPSImgDirectionRef)
                    Assert.Equal("2024-05-17", details.DateTime_DATE)
                    Assert.Equal("TestCam", details.Make)
