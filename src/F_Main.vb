@@ -403,7 +403,7 @@ Public Class F_Main
         End If
     End Sub
 
-    Private Sub COMB_ProjSysName_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles COMB_ProjSysName.TextChanged
+    Private Sub COMB_ProjSysName_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles COMB_ProjSysName.SelectedIndexChanged
         'refresh PropertyGrid to show coordinates for this image from gps-infos
         If Not Me.PG_ImageDetails.SelectedObject Is Nothing Then
             ' Assigning the same object again does not refresh the grid. Clearing it first forces
