@@ -34,7 +34,7 @@ Friend Module Ui
         Using done As New ManualResetEventSlim()
             pWork.Add(Sub()
                           Try
-                              My.MySettings.Default.Reset()
+                              ForgetSettings()
                               Application.DocumentManager.Add("")
                               body()
                           Catch ex As Exception
@@ -49,6 +49,16 @@ Friend Module Ui
             done.Wait()
         End Using
         failure?.Throw()
+    End Sub
+
+    ''' <summary>Starts as a new user: deletes the settings file that Mono keeps for the tests, and reloads.</summary>
+    Private Sub ForgetSettings()
+        For Each company As String In Directory.GetDirectories(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData))
+            For Each settingsFolder As String In Directory.GetDirectories(company, "TORTERIOGpsImage.Tests*")
+                Directory.Delete(settingsFolder, True)
+            Next
+        Next
+        My.MySettings.Default.Reload()
     End Sub
 
     ''' <summary>Runs the command as a user types it and returns the add-in's window, if it opened one.</summary>
