@@ -77,7 +77,7 @@ Public Class InsertTests
                    window.COMB_ProjSysCategories.SelectedItem = "M3D:UTM, WGS84 Datum"
                    window.COMB_ProjSysName.SelectedItem = "UTM84-32N"
                    window.TXT_DirectoryName.Text = Tree
-                   window.TREE_Files.Nodes(0).Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = "A").Checked = True
+                   Ui.Node(window, "tree", "A").Checked = True
                    Dim written As String = Ui.CommandLine(Sub() window.CMD_OK.PerformClick())
 
                    Assert.Contains("Warning: no GPSImageDirection available (Image: " & Path.Combine(Tree, "A", "deep", "plain.JPG") & ")", written)

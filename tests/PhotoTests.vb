@@ -6,26 +6,16 @@ Public Class PhotoTests
         Return String.Join(" ", nodes.Cast(Of TreeNode).OrderBy(Function(n) n.Text).Select(Function(n) n.Text & If(n.Nodes.Count > 0, "[" & Describe(n.Nodes) & "]", "")))
     End Function
 
-    Private Shared Function Node(window As F_Main, ParamArray names() As String) As ImgTreeNode
-        Dim nodes As TreeNodeCollection = window.TREE_Files.Nodes
-        Dim found As TreeNode = Nothing
-        For Each name As String In names
-            found = nodes.Cast(Of TreeNode).Single(Function(n) n.Text = name)
-            nodes = found.Nodes
-        Next
-        Return CType(found, ImgTreeNode)
-    End Function
-
     <Fact>
     Public Sub TypedFolderGivesTheTreeOfFoldersAndPhotosAndIsSaved()
         Ui.Run(Sub()
                    Dim window As F_Main = Ui.OpenWindow()
                    window.TXT_DirectoryName.Text = Tree
                    Assert.Equal("tree[A[deep[plain.JPG] north.JPG] B[southwest.JPG]]", Describe(window.TREE_Files.Nodes))
-                   Dim plain As ImgTreeNode = Node(window, "tree", "A", "deep", "plain.JPG")
+                   Dim plain As ImgTreeNode = Ui.Node(window, "tree", "A", "deep", "plain.JPG")
                    Assert.True(plain.pIsImageNode)
                    Assert.Equal(Path.Combine(Tree, "A", "deep", "plain.JPG"), plain.pImgFullFileName)
-                   Assert.Equal(Path.Combine(Tree, "A", "deep"), Node(window, "tree", "A", "deep").pDirFullName)
+                   Assert.Equal(Path.Combine(Tree, "A", "deep"), Ui.Node(window, "tree", "A", "deep").pDirFullName)
                    Assert.Equal(Tree, My.MySettings.Default.BaseDirectoryNamePrevious)
                End Sub)
     End Sub
@@ -48,13 +38,13 @@ Public Class PhotoTests
         Ui.Run(Sub()
                    Dim window As F_Main = Ui.OpenWindow()
                    window.TXT_DirectoryName.Text = Tree
-                   Dim folderA As ImgTreeNode = Node(window, "tree", "A")
+                   Dim folderA As ImgTreeNode = Ui.Node(window, "tree", "A")
                    folderA.Checked = True
-                   Assert.True(Node(window, "tree", "A", "deep", "plain.JPG").Checked)
-                   Assert.True(Node(window, "tree", "A", "north.JPG").Checked)
-                   Assert.False(Node(window, "tree", "B", "southwest.JPG").Checked)
+                   Assert.True(Ui.Node(window, "tree", "A", "deep", "plain.JPG").Checked)
+                   Assert.True(Ui.Node(window, "tree", "A", "north.JPG").Checked)
+                   Assert.False(Ui.Node(window, "tree", "B", "southwest.JPG").Checked)
                    folderA.Checked = False
-                   Assert.False(Node(window, "tree", "A", "deep", "plain.JPG").Checked)
+                   Assert.False(Ui.Node(window, "tree", "A", "deep", "plain.JPG").Checked)
                End Sub)
     End Sub
 
@@ -64,7 +54,7 @@ Public Class PhotoTests
                    Dim window As F_Main = Ui.OpenWindow()
                    window.TXT_DirectoryName.Text = Tree
                    Dim preview As PictureBox = CType(window.Controls.Find("PICBOX_ImagePreview", True).Single(), PictureBox)
-                   window.TREE_Files.SelectedNode = Node(window, "tree", "A", "north.JPG")
+                   window.TREE_Files.SelectedNode = Ui.Node(window, "tree", "A", "north.JPG")
                    Assert.NotNull(preview.Image)
                    Dim details As GpsImageLib.GpsImageExifInfo = CType(window.PG_ImageDetails.SelectedObject, GpsImageLib.GpsImageExifInfo)
                    Assert.Equal(48.137154, details.GPSLatitudeDec, 4)
@@ -75,7 +65,7 @@ Public Class PhotoTests
                    Assert.Equal("2024-05-17", details.DateTime_DATE)
                    Assert.Equal("TestCam", details.Make)
                    Assert.Equal("north.JPG", details.FileNameShort)
-                   window.TREE_Files.SelectedNode = Node(window, "tree", "A")
+                   window.TREE_Files.SelectedNode = Ui.Node(window, "tree", "A")
                    Assert.Null(preview.Image)
                End Sub)
     End Sub

@@ -26,7 +26,7 @@ Public Class ProjectionTests
         Ui.Run(Sub()
                    Dim window As F_Main = Ui.OpenWindow()
                    window.TXT_DirectoryName.Text = Path.Combine(Ui.Photos, "tree")
-                   window.TREE_Files.SelectedNode = window.TREE_Files.Nodes(0).Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = "A").Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = "north.JPG")
+                   window.TREE_Files.SelectedNode = Ui.Node(window, "tree", "A", "north.JPG")
                    Dim details As GpsImageLib.GpsImageExifInfo = CType(window.PG_ImageDetails.SelectedObject, GpsImageLib.GpsImageExifInfo)
                    window.COMB_ProjSysCategories.SelectedItem = "M3D:UTM, WGS84 Datum"
                    window.COMB_ProjSysName.SelectedItem = "UTM84-32N"

@@ -68,6 +68,17 @@ Friend Module Ui
         Return System.Windows.Forms.Application.OpenForms.OfType(Of F_Main)().SingleOrDefault()
     End Function
 
+    ''' <summary>The tree node at the path of node texts.</summary>
+    Function Node(window As F_Main, ParamArray names() As String) As ImgTreeNode
+        Dim nodes As TreeNodeCollection = window.TREE_Files.Nodes
+        Dim found As TreeNode = Nothing
+        For Each name As String In names
+            found = nodes.Cast(Of TreeNode).Single(Function(n) n.Text = name)
+            nodes = found.Nodes
+        Next
+        Return CType(found, ImgTreeNode)
+    End Function
+
     ''' <summary>Runs the action, closing each message box that it shows; returns their texts.</summary>
     Function Answering(action As Action) As List(Of String)
         Dim texts As New List(Of String)
