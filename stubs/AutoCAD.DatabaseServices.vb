@@ -89,8 +89,8 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
     Public MustInherit Class DBObject
         Public ReadOnly Property Database As Database
-        Public ReadOnly Property OwnerId As ObjectId
         Public ReadOnly Property IsWriteEnabled As Boolean
+        ''' <summary>Nothing erases objects in this stand-in.</summary>
         Public ReadOnly Property IsErased As Boolean
 
         Public ReadOnly Property ObjectId As ObjectId
@@ -103,16 +103,11 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             _IsWriteEnabled = True
         End Sub
 
-        Public Sub [Erase]()
-            _IsErased = True
-        End Sub
-
         Friend MustOverride ReadOnly Property DxfName As String
 
-        ''' <summary>Puts the object into the drawing below its owner and gives it its id.</summary>
-        Friend Function Attach(db As Database, owner As ObjectId) As ObjectId
+        ''' <summary>Puts the object into the drawing (Nothing: takes it out) and gives it its id.</summary>
+        Friend Function Attach(db As Database) As ObjectId
             _Database = db
-            _OwnerId = owner
             Return ObjectId
         End Function
     End Class
@@ -136,7 +131,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         ''' <summary>A copy that is not in any drawing yet.</summary>
         Friend Overridable Function Copy() As Entity
             Dim clone As Entity = CType(MemberwiseClone(), Entity)
-            clone.Attach(Nothing, ObjectId.Null)
+            clone.Attach(Nothing)
             Return clone
         End Function
     End Class
@@ -199,7 +194,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
         Public Function AppendAttribute(attributeToAdd As AttributeReference) As ObjectId
             attributeToAdd.LayerId = pOwner.LayerId
-            pItems.Add(attributeToAdd.Attach(pOwner.Database, pOwner.ObjectId))
+            pItems.Add(attributeToAdd.Attach(pOwner.Database))
             Return attributeToAdd.ObjectId
         End Function
 
@@ -276,7 +271,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
     Public Class RasterImageDef
         Inherits DBObject
         Public Property SourceFileName As String = ""
-        Public ReadOnly Property IsLoaded As Boolean
         ''' <summary>The picture's size in pixels, known once it is loaded.</summary>
         Public ReadOnly Property Size As Vector2d
         Friend Overrides ReadOnly Property DxfName As String = "IMAGEDEF"
@@ -286,7 +280,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Using picture As System.Drawing.Image = System.Drawing.Image.FromFile(SourceFileName)
                 _Size = New Vector2d(picture.Width, picture.Height)
             End Using
-            _IsLoaded = True
         End Sub
 
         Public Shared Function GetImageDictionary(database As Database) As ObjectId
@@ -375,7 +368,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Function
 
         Public Function SetAt(searchKey As String, newValue As DBObject) As ObjectId
-            pEntries(searchKey) = New DBDictionaryEntry(searchKey, newValue.Attach(Database, ObjectId))
+            pEntries(searchKey) = New DBDictionaryEntry(searchKey, newValue.Attach(Database))
             Return newValue.ObjectId
         End Function
 
@@ -432,7 +425,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Property
 
         Public Function Add(value As SymbolTableRecord) As ObjectId
-            pRecords.Add(value.Name, value.Attach(Database, ObjectId))
+            pRecords.Add(value.Name, value.Attach(Database))
             Return value.ObjectId
         End Function
     End Class
@@ -463,26 +456,20 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Friend ReadOnly Entities As New List(Of Entity)
         Friend Overrides ReadOnly Property DxfName As String = "BLOCK_RECORD"
 
-        Public ReadOnly Property HasAttributeDefinitions As Boolean
-            Get
-                Return Entities.OfType(Of AttributeDefinition).Any()
-            End Get
-        End Property
-
         ''' <summary>Adds the entity; one without a layer goes on layer "0".</summary>
         Public Function AppendEntity(entity As Entity) As ObjectId
             If entity.LayerId.IsNull Then entity.LayerId = CType(Database.LayerTableId.Target, LayerTable)("0")
             Entities.Add(entity)
-            Return entity.Attach(Database, ObjectId)
+            Return entity.Attach(Database)
         End Function
 
         Public Function GetEnumerator() As BlockTableRecordEnumerator
-            Return New BlockTableRecordEnumerator(Entities.Where(Function(e) Not e.IsErased).Select(Function(e) e.ObjectId))
+            Return New BlockTableRecordEnumerator(Entities.Select(Function(e) e.ObjectId))
         End Function
 
         ''' <summary>Appends copies of another block's entities, block references with their attributes.</summary>
         Friend Sub AppendCopiesOf(source As BlockTableRecord)
-            For Each original As Entity In source.Entities.Where(Function(e) Not e.IsErased)
+            For Each original As Entity In source.Entities
                 Dim copy As Entity = original.Copy()
                 If original.Database IsNot Database Then copy.LayerId = ObjectId.Null
                 AppendEntity(copy)
@@ -502,7 +489,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public ReadOnly Property LayerTableId As ObjectId
         Public ReadOnly Property NamedObjectsDictionaryId As ObjectId
         Public ReadOnly Property LayoutDictionaryId As ObjectId
-        Public ReadOnly Property Filename As String = ""
         Public ReadOnly Property TransactionManager As New TransactionManager()
 
         Public Sub New(buildDefaultDrawing As Boolean, noDocument As Boolean)
@@ -514,9 +500,9 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Dim blocks As New BlockTable()
             Dim layers As New LayerTable()
             Dim named As New DBDictionary()
-            _BlockTableId = blocks.Attach(Me, ObjectId.Null)
-            _LayerTableId = layers.Attach(Me, ObjectId.Null)
-            _NamedObjectsDictionaryId = named.Attach(Me, ObjectId.Null)
+            _BlockTableId = blocks.Attach(Me)
+            _LayerTableId = layers.Attach(Me)
+            _NamedObjectsDictionaryId = named.Attach(Me)
             layers.Add(New LayerTableRecord With {.Name = "0"})
             Dim layouts As New DBDictionary()
             _LayoutDictionaryId = named.SetAt("ACAD_LAYOUT", layouts)
@@ -528,7 +514,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Sub ReadDwgFile(fileName As String, fileSharing As IO.FileShare, allowCPConversion As Boolean, password As String)
             If Not IO.File.Exists(fileName) Then Throw New IO.FileNotFoundException("Drawing not found", fileName)
             BuildEmptyDrawing()
-            _Filename = fileName
         End Sub
 
         ''' <summary>Makes the model space of another drawing a block of this one.</summary>
@@ -557,7 +542,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
         Public Function GetObject(id As ObjectId, mode As OpenMode) As DBObject
             If IsDisposed Then Throw New ObjectDisposedException("Transaction")
-            If id.IsNull OrElse id.IsErased Then Throw New ArgumentException("The object is not in the drawing.")
+            If id.IsNull Then Throw New ArgumentException("The object is not in the drawing.")
             If mode = OpenMode.ForWrite Then id.Target.UpgradeOpen()
             Return id.Target
         End Function
