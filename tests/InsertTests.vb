@@ -132,6 +132,28 @@ Public Class InsertTests
     End Sub
 
     <Fact>
+    Public Sub BlockMissingInTheDrawingIsTakenFromTheSupportPath()
+        Dim support As String = Path.Combine(Path.GetTempPath(), "RalraTiaSymbols")
+        Directory.CreateDirectory(support)
+        File.WriteAllText(Path.Combine(support, "Tripod.dwg"), "")
+        Application.SetSystemVariable("ACADPREFIX", support)
+        Try
+            Ui.Run(Sub()
+                       Dim window As F_Main = OpenWindowOnDrawing()
+                       Options.BlockName_A = "Tripod"
+                       window.TXT_DirectoryName.Text = Tree
+                       Ui.Node(window, "tree", "A", "north.JPG").Checked = True
+                       Ui.CommandLine(Sub() window.CMD_OK.PerformClick())
+                       Using tr As Transaction = Db().TransactionManager.StartTransaction()
+                           Assert.Equal("Tripod", Assert.Single(ModelSpace(Of BlockReference)(tr)).Name)
+                       End Using
+                   End Sub)
+        Finally
+            Application.SetSystemVariable("ACADPREFIX", "")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub CreateLayoutsFillsCopiesOfTheTemplateLayout()
         Ui.Run(Sub()
                    Dim window As F_Main = OpenWindowOnDrawing()
