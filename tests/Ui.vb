@@ -53,7 +53,7 @@ Friend Module Ui
 
     ''' <summary>Starts as a new user: deletes the settings file that Mono keeps for the tests, and reloads.</summary>
     Private Sub ForgetSettings()
-        For Each company As String In Directory.GetDirectories(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData))
+        For Each company As String In Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)).GetDirectories().Select(Function(d) d.FullName)
             For Each settingsFolder As String In Directory.GetDirectories(company, "TORTERIOGpsImage.Tests*")
                 Directory.Delete(settingsFolder, True)
             Next
