@@ -387,8 +387,9 @@ Friend Class ImgAcadHandler
     End Function
 
     ''' <summary>
-    ''' Writes EXIF values into the reference's attributes and adds the photo to the block
-    ''' definition opened through BlockId, at the reference's position and rotation. Returns False
+    ''' Writes EXIF values into the reference's attributes and adds the photo to the block table
+    ''' record that owns the reference (its BlockId, e.g. the layout's paper space), at the
+    ''' reference's position and rotation. Returns False
     ''' if the image could not be inserted or any step threw.
     ''' </summary>
     Private Function assignDataToBlRef(ByRef BlRef As BlockReference, ByRef ImgTreeNodeItem As ImgTreeNode) As Boolean

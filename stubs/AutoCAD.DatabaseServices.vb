@@ -115,6 +115,16 @@ Namespace Autodesk.AutoCAD.DatabaseServices
     Public MustInherit Class Entity
         Inherits DBObject
         Public Property LayerId As ObjectId
+        ''' <summary>The id of the block table record that the entity was appended to; null before.</summary>
+        Public Property BlockId As ObjectId
+            Get
+                Return pBlockId
+            End Get
+            Friend Set(value As ObjectId)
+                pBlockId = value
+            End Set
+        End Property
+        Private pBlockId As ObjectId
 
         Public ReadOnly Property GeometricExtents As Extents3d
             Get
@@ -132,6 +142,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Friend Overridable Function Copy() As Entity
             Dim clone As Entity = CType(MemberwiseClone(), Entity)
             clone.Attach(Nothing)
+            clone.BlockId = ObjectId.Null
             Return clone
         End Function
     End Class
@@ -215,11 +226,11 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Private pAttributes As AttributeCollection
 
         ''' <summary>The id of the block definition that this reference shows.</summary>
-        Public ReadOnly Property BlockId As ObjectId
+        Public ReadOnly Property BlockTableRecord As ObjectId
 
         Public Sub New(position As Point3d, blockTableRecord As ObjectId)
             Me.Position = position
-            _BlockId = blockTableRecord
+            _BlockTableRecord = blockTableRecord
             pAttributes = New AttributeCollection(Me)
         End Sub
 
@@ -227,7 +238,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
         Public ReadOnly Property Name As String
             Get
-                Return CType(BlockId.Target, BlockTableRecord).Name
+                Return CType(BlockTableRecord.Target, BlockTableRecord).Name
             End Get
         End Property
 
@@ -244,7 +255,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Property
 
         Friend Overrides Function ExtentPoints() As Point3d()
-            Dim definition As BlockTableRecord = CType(BlockId.Target, BlockTableRecord)
+            Dim definition As BlockTableRecord = CType(BlockTableRecord.Target, BlockTableRecord)
             Return definition.Entities.SelectMany(Function(e) e.ExtentPoints()).Select(Function(p) p.TransformBy(BlockTransform)).ToArray()
         End Function
 
@@ -460,6 +471,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Function AppendEntity(entity As Entity) As ObjectId
             If entity.LayerId.IsNull Then entity.LayerId = CType(Database.LayerTableId.Target, LayerTable)("0")
             Entities.Add(entity)
+            entity.BlockId = ObjectId
             Return entity.Attach(Database)
         End Function
 

@@ -166,17 +166,21 @@ Public Class InsertTests
                    Ui.CommandLine(Sub() window.CMD_OK.PerformClick())
 
                    Using tr As Transaction = Db().TransactionManager.StartTransaction()
-                       Dim frames = Function(layoutName As String) Entities(Of BlockReference)(tr, TORTERIOAcLayout.getLayout(tr, Db(), layoutName, OpenMode.ForRead).BlockTableRecordId).Select(Function(r) Attributes(tr, r)).ToList()
+                       Dim space = Function(layoutName As String) TORTERIOAcLayout.getLayout(tr, Db(), layoutName, OpenMode.ForRead).BlockTableRecordId
+                       Dim frames = Function(layoutName As String) Entities(Of BlockReference)(tr, space(layoutName))
                        Assert.Null(TORTERIOAcLayout.getLayout(tr, Db(), "Layout1_03", OpenMode.ForRead))
-                       Dim filled As List(Of Dictionary(Of String, String)) = frames("Layout1_01").Concat(frames("Layout1_02")).ToList()
+                       Dim filled As List(Of Dictionary(Of String, String)) = frames("Layout1_01").Concat(frames("Layout1_02")).Select(Function(r) Attributes(tr, r)).ToList()
                        Assert.Equal({"-", "north.JPG", "plain.JPG", "southwest.JPG"}, filled.Select(Function(a) a("FileNameShort")).OrderBy(Function(n) n))
                        Assert.Equal(3, filled.Where(Function(a) a("make") = "TestCam").Count())
-                       Assert.True(frames("Layout1").All(Function(a) a("FileNameShort") = "-"))
-                       ' each filled frame got its photo inside the Frame block, as wide as the block's extents were
-                       Dim frameBlock As ObjectId = CType(tr.GetObject(Db().BlockTableId, OpenMode.ForRead), BlockTable)("Frame")
-                       Dim photos As List(Of RasterImage) = Entities(Of RasterImage)(tr, frameBlock)
-                       Assert.Equal(3, photos.Count)
-                       Assert.Equal(8, photos(0).Orientation.Xaxis.X, 6)
+                       Assert.True(frames("Layout1").All(Function(r) Attributes(tr, r)("FileNameShort") = "-"))
+                       ' each filled frame has its photo in its own layout, at the frame, as wide as the Frame block (8)
+                       For Each copy As String In {"Layout1_01", "Layout1_02"}
+                           Dim photos As List(Of RasterImage) = Entities(Of RasterImage)(tr, space(copy))
+                           Assert.Equal(frames(copy).Where(Function(r) Attributes(tr, r)("FileNameShort") <> "-").Select(Function(r) r.Position), photos.Select(Function(p) p.Orientation.Origin))
+                           Assert.All(photos, Sub(p) Assert.Equal(8, p.Orientation.Xaxis.X, 6))
+                       Next
+                       Assert.Empty(Entities(Of RasterImage)(tr, space("Layout1")))
+                       Assert.Empty(Entities(Of RasterImage)(tr, CType(tr.GetObject(Db().BlockTableId, OpenMode.ForRead), BlockTable)("Frame")))
                    End Using
                End Sub)
     End Sub
