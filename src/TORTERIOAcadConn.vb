@@ -156,7 +156,8 @@ Namespace Global.TORTERIO.TORTERIOAcadConn
         ''' <summary>
         ''' Inserts the photo into Space as a raster image at InsPoint, ImageWidth wide, as high as
         ''' the photo's proportions make it, turned by Rotation. The drawing's image dictionary
-        ''' holds one image definition per file name. Returns Nothing on failure.
+        ''' holds one image definition per photo file, keyed by its name (a second file of the same
+        ''' name gets "name_1", and so on). Returns Nothing on failure.
         ''' </summary>
         Public Shared Function insertRasterImageRef(ByVal Tr As Transaction, ByVal Space As BlockTableRecord, ByVal LayerId As ObjectId, ByVal ImageFile As String,
                                                     ByVal InsPoint As Point3d, ByVal ImageWidth As Double, ByVal Rotation As Double) As RasterImage
@@ -164,11 +165,18 @@ Namespace Global.TORTERIO.TORTERIOAcadConn
                 Dim DictId As ObjectId = RasterImageDef.GetImageDictionary(Space.Database)
                 If DictId.IsNull Then DictId = RasterImageDef.CreateImageDictionary(Space.Database)
                 Dim ImageDict As DBDictionary = Tr.GetObject(DictId, OpenMode.ForRead)
-                Dim DefName As String = IO.Path.GetFileNameWithoutExtension(ImageFile)
-                Dim ImageDef As RasterImageDef
-                If ImageDict.Contains(DefName) Then
+                Dim BaseName As String = IO.Path.GetFileNameWithoutExtension(ImageFile)
+                Dim DefName As String = BaseName
+                Dim ImageDef As RasterImageDef = Nothing
+                Dim Suffix As Integer = 0
+                While ImageDict.Contains(DefName)
                     ImageDef = Tr.GetObject(ImageDict.GetAt(DefName), OpenMode.ForRead)
-                Else
+                    If ImageDef.SourceFileName = ImageFile Then Exit While
+                    ImageDef = Nothing
+                    Suffix += 1
+                    DefName = BaseName & "_" & Suffix
+                End While
+                If ImageDef Is Nothing Then
                     ImageDef = New RasterImageDef With {.SourceFileName = ImageFile}
                     ImageDef.Load()
                     ImageDict.UpgradeOpen()

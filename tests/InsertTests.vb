@@ -154,6 +154,31 @@ Public Class InsertTests
     End Sub
 
     <Fact>
+    Public Sub SameNamedPhotosOfTwoFoldersKeepTheirOwnPictures()
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "RalraTiaSameNames")
+        Dim photos As String() = {Path.Combine(folder, "X", "north.JPG"), Path.Combine(folder, "Y", "north.JPG")}
+        For Each pair In photos.Zip({Path.Combine(Tree, "A", "north.JPG"), Path.Combine(Tree, "B", "southwest.JPG")}, Function(target, source) (target, source))
+            Directory.CreateDirectory(Path.GetDirectoryName(pair.target))
+            File.Copy(pair.source, pair.target, True)
+        Next
+        Ui.Run(Sub()
+                   Dim window As F_Main = OpenWindowOnDrawing()
+                   Options.ImageInsert_A = True
+                   window.TXT_DirectoryName.Text = folder
+                   window.TREE_Files.Nodes(0).Checked = True
+                   ' twice: the second insert reuses each photo's image definition
+                   Ui.CommandLine(Sub() window.CMD_OK.PerformClick())
+                   Ui.CommandLine(Sub() window.CMD_OK.PerformClick())
+                   Using tr As Transaction = Db().TransactionManager.StartTransaction()
+                       Dim definitions As List(Of RasterImageDef) = ModelSpace(Of RasterImage)(tr).Select(Function(i) CType(tr.GetObject(i.ImageDefId, OpenMode.ForRead), RasterImageDef)).ToList()
+                       Assert.Equal(4, definitions.Count)
+                       Assert.Equal(photos, definitions.Distinct().Select(Function(d) d.SourceFileName).OrderBy(Function(n) n))
+                       Assert.Equal(2, CType(tr.GetObject(RasterImageDef.GetImageDictionary(Db()), OpenMode.ForRead), DBDictionary).Count)
+                   End Using
+               End Sub)
+    End Sub
+
+    <Fact>
     Public Sub CreateLayoutsFillsCopiesOfTheTemplateLayout()
         Ui.Run(Sub()
                    Dim window As F_Main = OpenWindowOnDrawing()
