@@ -121,9 +121,10 @@ Public Class F_Main
                 'get existing subdirectories
                 Dim tDirList As System.Collections.ObjectModel.ReadOnlyCollection(Of String) = My.Computer.FileSystem.GetDirectories(tDirChecked & "\", FileIO.SearchOption.SearchTopLevelOnly)
                 Dim tDirListStr As System.Collections.Generic.List(Of String) = Nothing
-                'use base dir if no sub dirs exist or use subdirs to run search
+                'use base dir if no sub dirs exist or use the base dir's own files and the subdirs to run search
                 If Not tDirList Is Nothing AndAlso tDirList.Count > 0 Then
                     tDirListStr = tDirList.ToList
+                    tDirListStr.Insert(0, tDirChecked)
                 Else
                     tDirListStr = New Generic.List(Of String)
                     tDirListStr.Add(tDirChecked)
@@ -134,7 +135,7 @@ Public Class F_Main
                     Try
                         'get files
                         Dim tFileList As System.Collections.ObjectModel.ReadOnlyCollection(Of String) _
-                             = My.Computer.FileSystem.GetFiles(tActDirectory & "\", FileIO.SearchOption.SearchAllSubDirectories, pImgFileNameExtensions)
+                             = My.Computer.FileSystem.GetFiles(tActDirectory & "\", If(tActDirectory = tDirChecked, FileIO.SearchOption.SearchTopLevelOnly, FileIO.SearchOption.SearchAllSubDirectories), pImgFileNameExtensions)
                         'add images to ui-list
                         If Not tFileList Is Nothing AndAlso tFileList.Count > 0 Then
                             Me.Cursor = Cursors.WaitCursor

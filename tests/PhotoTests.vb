@@ -10,6 +10,8 @@ Public Class PhotoTests
     Public Sub TypedFolderGivesTheTreeOfFoldersAndPhotosAndIsSaved()
         Ui.Run(Sub()
                    Dim window As F_Main = Ui.OpenWindow()
+                   window.TXT_DirectoryName.Text = Path.Combine(Tree, "A")
+                   Assert.Equal("A[deep[plain.JPG] north.JPG]", Describe(window.TREE_Files.Nodes))
                    window.TXT_DirectoryName.Text = Tree
                    Assert.Equal("tree[A[deep[plain.JPG] north.JPG] B[southwest.JPG]]", Describe(window.TREE_Files.Nodes))
                    Dim plain As ImgTreeNode = Ui.Node(window, "tree", "A", "deep", "plain.JPG")
