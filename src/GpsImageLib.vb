@@ -1019,24 +1019,24 @@ Public Class GpsImageLib
         <DisplayName("GPSAltitudeRef"), Category("GPS - Camera Position"), Description("Altitude reference")> Property GPSAltitudeRef As String
 
         ''' <summary>
-        ''' Parsed again from the stored text on every read. Returns 0.0 when no latitude was
-        ''' found.
+        ''' Parsed again from the stored text on every read, negative for a south latitude.
+        ''' Returns 0.0 when no latitude was found.
         ''' </summary>
         <DisplayName("GPSLatitudeDec"), Category("GPS - Camera Position"), Description("Latitude (decimal)")>
         Public ReadOnly Property GPSLatitudeDec As Double
             Get
-                Return convAngleToDecimal(GPSLatitude)
+                Return If(GPSLatitudeRef = "South latitude", -1, 1) * convAngleToDecimal(GPSLatitude)
             End Get
         End Property
 
         ''' <summary>
-        ''' Parsed again from the stored text on every read. Returns 0.0 when no longitude was
-        ''' found.
+        ''' Parsed again from the stored text on every read, negative for a west longitude.
+        ''' Returns 0.0 when no longitude was found.
         ''' </summary>
         <DisplayName("GPSLongitudeDec"), Category("GPS - Camera Position"), Description("Longitude (decimal)")>
         Public ReadOnly Property GPSLongitudeDec As Double
             Get
-                Return convAngleToDecimal(GPSLongitude)
+                Return If(GPSLongitudeRef = "West longitude", -1, 1) * convAngleToDecimal(GPSLongitude)
             End Get
         End Property
 

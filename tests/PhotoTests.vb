@@ -80,6 +80,8 @@ Public Class PhotoTests
         Assert.Equal("Magnetic direction", southWest.GPSImgDirectionRef)
         Assert.Equal("reserved", GpsImageLib.getExifInfo(Path.Combine(Ui.Photos, "bad", "reserved.JPG")).GPSImgDirectionRef)
         Assert.Equal("33° 30' 0""", southWest.GPSLatitude)
+        Assert.Equal(-33.5, southWest.GPSLatitudeDec, 6)
+        Assert.Equal(-70.25, southWest.GPSLongitudeDec, 6)
         Assert.Equal("F/2.8", southWest.FNumber)
         Assert.Equal("1/250 sec", southWest.ExposureTime)
         Assert.Equal("2024:05:17 10:30:00", southWest.DateTime)
