@@ -367,7 +367,7 @@ Public Class F_Main
             If Not tCoordSysNames Is Nothing AndAlso tCoordSysNames.Count > 0 Then
                 For Each tCoordSysCateg As String In tCoordSysNames
                     'check if FilterValue if set matches Projectionsystemname
-                    If String.IsNullOrWhiteSpace(Me.TXT_Filter.Text) OrElse tCoordSysCateg.ToUpper Like "*" & Me.TXT_Filter.Text.ToUpper & "*" Then
+                    If String.IsNullOrWhiteSpace(Me.TXT_Filter.Text) OrElse tCoordSysCateg.ToUpper.Contains(Me.TXT_Filter.Text.ToUpper) Then
                         Dim iAdded As Integer = Me.COMB_ProjSysName.Items.Add(tCoordSysCateg)
                         ' Selecting an index raises COMB_ProjSysName_TextChanged. If the saved
                         ' name is filtered out, index 0 is selected later and overwrites the saved

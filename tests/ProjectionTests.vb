@@ -18,6 +18,8 @@ Public Class ProjectionTests
                    Assert.Equal("UTM84-32N", My.MySettings.Default.ProjSys_LastProjSysName)
                    window.TXT_Filter.Text = "zone"
                    Assert.Equal({"no ProjectionSystems available"}, Names(window))
+                   window.TXT_Filter.Text = "["
+                   Assert.Equal({"no ProjectionSystems available"}, Names(window))
                End Sub)
     End Sub
 
