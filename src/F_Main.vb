@@ -250,8 +250,10 @@ Public Class F_Main
             ' the same file.
             If tImgFullFileName.ToUpper <> tActTreeNode.pImgFullFileName.ToUpper Then
                 Try
-                    'load image from file
-                    Me.PICBOX_ImagePreview.Image = Image.FromFile(tActTreeNode.pImgFullFileName)
+                    'load image from file, the previous one is disposed once replaced
+                    Using tPreviousImage As Image = Me.PICBOX_ImagePreview.Image
+                        Me.PICBOX_ImagePreview.Image = Image.FromFile(tActTreeNode.pImgFullFileName)
+                    End Using
                     Me.PICBOX_ImagePreview.Tag = tActTreeNode.pImgFullFileName
                     'show image details in propertygrid
                     Me.PG_ImageDetails.SelectedObject = GpsImageLib.getExifInfo(tActTreeNode.pImgFullFileName)
@@ -262,9 +264,13 @@ Public Class F_Main
 
         End If
 
-        ' The preview is cleared for folder nodes, missing files and images that fail to load.
+        ' The preview is cleared for folder nodes, missing files and images that fail to load, and
+        ' the shown path is forgotten so that selecting the image again reloads it.
         If tFilenameExists = False Then
-            Me.PICBOX_ImagePreview.Image = Nothing
+            Using tPreviousImage As Image = Me.PICBOX_ImagePreview.Image
+                Me.PICBOX_ImagePreview.Image = Nothing
+            End Using
+            Me.PICBOX_ImagePreview.Tag = Nothing
         End If
     End Sub
 
