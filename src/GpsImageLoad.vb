@@ -52,7 +52,7 @@ Public Class GpsImageLoad
                     If pImportFormObj Is Nothing OrElse pImportFormObj.IsDisposed Then pImportFormObj = New F_Main()
                     Autodesk.AutoCAD.ApplicationServices.Application.ShowModelessDialog(pImportFormObj)
                 Catch ex As System.Exception
-                    Debug.Print("Form load failed")
+                    MsgBox("Form load failed" & vbCrLf & ex.Message)
                 End Try
             End If
         End Sub
