@@ -483,7 +483,7 @@ Public Class GpsImageLib
                                 mString = System.Text.Encoding.ASCII.GetString(mPropItem.Value).Trim(vbNullChar)
                             Case &H9286
                                 mString = System.Text.Encoding.ASCII.GetString(mPropItem.Value).Trim(vbNullChar)
-                            Case &H18 '24
+                            Case &H1B '27
                                 mString = System.Text.Encoding.ASCII.GetString(mPropItem.Value).Trim(vbNullChar)
                             Case &H1C '28
                                 mString = System.Text.Encoding.ASCII.GetString(mPropItem.Value).Trim(vbNullChar)
