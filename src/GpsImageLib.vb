@@ -1152,9 +1152,8 @@ Public Class GpsImageLib
                 Next
 
                 ' Val accepts only a point as decimal separator, so the commas that
-                ' culture-formatted minutes and seconds may carry are replaced first. The
-                ' degrees part is passed on unchanged.
-                RetVal = Val(mSplitChars(0)) +
+                ' culture-formatted degrees, minutes and seconds may carry are replaced first.
+                RetVal = Val(mSplitChars(0).Replace(",", ".")) +
                     Val(mSplitChars(1).Replace(",", ".")) * 1.0 / 60.0 +
                     Val(mSplitChars(2).Replace(",", ".")) * 1.0 / 3600.0
 
