@@ -110,12 +110,12 @@ Friend Class ImgAcadHandler
         If retB Then
             Try
                 ImageExifInfo = GpsImageLib.getExifInfo(ImgFullFileName)
-                ' Without a projection system name, latitude is used as X and longitude as Y,
+                ' Without a projection system name, longitude is used as X and latitude as Y,
                 ' still in degrees.
                 If F_Main.mySharedFormObj.ProjSysName.Trim.Length > 0 Then
                     retB = ImageExifInfo.getProjectedInsPnt(InsPoint3d, RetErrStr)
                 Else
-                    InsPoint3d = New Autodesk.AutoCAD.Geometry.Point3d(ImageExifInfo.GPSLatitudeDec, ImageExifInfo.GPSLongitudeDec, 0)
+                    InsPoint3d = New Autodesk.AutoCAD.Geometry.Point3d(ImageExifInfo.GPSLongitudeDec, ImageExifInfo.GPSLatitudeDec, 0)
                 End If
 
                 If retB Then
