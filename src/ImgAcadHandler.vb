@@ -173,7 +173,7 @@ Friend Class ImgAcadHandler
                 ' filled from the EXIF data before invalid characters are replaced.
                 Dim CurLayerName As String = getValidLayername(objPropertyToString(CurProgLayerName, ImageExifInfo))
                 Dim CurLayerID As ObjectId = TORTERIOAcadConn.TORTERIOAcTools.createLayer(pTrAct, pModSp.Database, CurLayerName, 7, -1, 0, "", True, True, 0)
-                Dim CurBlockFitFullname As String = TORTERIOAcadConn.TORTERIOAcTools.BlockNameToFullName(pTrAct, pAcadDoc, CurProgBlockName, {My.Application.Info.DirectoryPath & "..\..\..\Symbols\RalraTia"}, True)
+                Dim CurBlockFitFullname As String = TORTERIOAcadConn.TORTERIOAcTools.BlockNameToFullName(pTrAct, pAcadDoc, CurProgBlockName, {My.Application.Info.DirectoryPath & "\..\..\..\Symbols\RalraTia"}, True)
 
                 ' A Nothing or blank result is reported as a block that was not found.
                 If CurBlockFitFullname IsNot Nothing AndAlso CurBlockFitFullname.Trim.Length > 0 Then
