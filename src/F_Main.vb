@@ -371,14 +371,14 @@ Public Class F_Main
             End If
 
             If Not tCoordSysNames Is Nothing AndAlso tCoordSysNames.Count > 0 Then
-                For Each tCoordSysCateg As String In tCoordSysNames
+                For Each tCoordSysName As String In tCoordSysNames
                     'check if FilterValue if set matches Projectionsystemname
-                    If String.IsNullOrWhiteSpace(Me.TXT_Filter.Text) OrElse tCoordSysCateg.ToUpper.Contains(Me.TXT_Filter.Text.ToUpper) Then
-                        Dim iAdded As Integer = Me.COMB_ProjSysName.Items.Add(tCoordSysCateg)
-                        ' Selecting an index raises COMB_ProjSysName_TextChanged. If the saved
-                        ' name is filtered out, index 0 is selected later and overwrites the saved
-                        ' name.
-                        If tCoordSysCateg = My.Settings.ProjSys_LastProjSysName Then Me.COMB_ProjSysName.SelectedIndex = iAdded
+                    If String.IsNullOrWhiteSpace(Me.TXT_Filter.Text) OrElse tCoordSysName.ToUpper.Contains(Me.TXT_Filter.Text.ToUpper) Then
+                        Dim iAdded As Integer = Me.COMB_ProjSysName.Items.Add(tCoordSysName)
+                        ' Selecting an index raises COMB_ProjSysName_SelectedIndexChanged. If the
+                        ' saved name is filtered out, index 0 is selected later and overwrites the
+                        ' saved name.
+                        If tCoordSysName = My.Settings.ProjSys_LastProjSysName Then Me.COMB_ProjSysName.SelectedIndex = iAdded
                     End If
                 Next
 
@@ -410,7 +410,7 @@ Public Class F_Main
         End If
     End Sub
 
-    Private Sub COMB_ProjSysName_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles COMB_ProjSysName.SelectedIndexChanged
+    Private Sub COMB_ProjSysName_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles COMB_ProjSysName.SelectedIndexChanged
         'refresh PropertyGrid to show coordinates for this image from gps-infos
         If Not Me.PG_ImageDetails.SelectedObject Is Nothing Then
             ' Assigning the same object again does not refresh the grid. Clearing it first forces
