@@ -522,7 +522,7 @@ Public Class GpsImageLib
                     Select Case mField
                         Case GetType(Double).Name : mRetInfo.SetValue(RetVal, Convert.ToDouble(mString), Nothing)
                         Case GetType(Integer).Name : mRetInfo.SetValue(RetVal, Convert.ToInt32(mString), Nothing)
-                        Case GetType(String).Name : mRetInfo.SetValue(RetVal, Convert.ToString(mString), Nothing)
+                        Case GetType(String).Name : mRetInfo.SetValue(RetVal, mString, Nothing)
                         ' Any other property type receives the text unchanged and must accept
                         ' a String.
                         Case Else : mRetInfo.SetValue(RetVal, mString, Nothing)
