@@ -195,8 +195,8 @@ Friend Class ImgAcadHandler
                             ' The offset is given relative to the block and is rotated about Z by
                             ' the block's rotation, so the image keeps its place next to the
                             ' symbol. For example, (10,0,0) at rotation π/2 becomes (0,10,0).
-                            Dim AdditionalXCoord As Vector3d = CurProgImgRelativeToBlock.RotateBy(BlRef.Rotation, New Vector3d(0, 0, 1))
-                            Dim ImgInsPoint3d As Point3d = BlRef.Position + AdditionalXCoord
+                            Dim ImgOffset As Vector3d = CurProgImgRelativeToBlock.RotateBy(BlRef.Rotation, Vector3d.ZAxis)
+                            Dim ImgInsPoint3d As Point3d = BlRef.Position + ImgOffset
                             Dim RImg As RasterImage = TORTERIOAcadConn.TORTERIOAcImage.insertRasterImageRef(pTrAct, pModSp, CurImgLayerID, ImgFullFileName, _
                                                                                                   ImgInsPoint3d, CurProgImgSizeX, BlRef.Rotation + CurProgImgRotationRad)
                         End If
