@@ -250,10 +250,7 @@ Friend Class ImgAcadHandler
     Friend Function getLayout(ByVal LayoutName As String) As Layout
         Dim retLayout As Layout = Nothing
         Try
-            Dim TempLayout = TORTERIOAcadConn.TORTERIOAcLayout.getLayout(pTrAct, pAcadDoc.Database, LayoutName, OpenMode.ForRead)
-            If TempLayout IsNot Nothing Then
-                retLayout = TempLayout
-            End If
+            retLayout = TORTERIOAcadConn.TORTERIOAcLayout.getLayout(pTrAct, pAcadDoc.Database, LayoutName, OpenMode.ForRead)
         Catch ex As Exception
 
         End Try
